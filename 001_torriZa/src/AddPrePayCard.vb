@@ -32,3 +32,20 @@ Public Class AddPrePayCard
     End Function
 
 End Class
+
+''' <summary>
+''' A new pre-pay card: its number, value and expiry date, and the attendant who adds it.
+''' </summary>
+<System.Xml.Serialization.XmlRoot("addPrePayRequestInfo")> _
+Public Class addPrePayRequestInfo
+    Public Property nvCardNumber As String
+    Public Property decCardValue As Decimal
+    Public Property dtExpiryDate As Date
+    Public Property intAttendantID As Integer
+End Class
+
+<System.Xml.Serialization.XmlRoot("addPrePayResponseInfo")> _
+Public Class addPrePayResponseInfo
+    Public Property ErrorCode As String
+    Public Property ErrorMessage As String
+End Class

@@ -24,8 +24,14 @@ Public Class LoggableWebService
     Private CouncilName As String
     Public Sub New()
         logFileName = CType(Application.Get("logFileName"), String)
+        ToMail = Application.Get("ToMail")
+        FromMail = Application.Get("FromMail")
+        FromPwd = Application.Get("FromPwd")
+        SMTPSrv = Application.Get("SMTPSrv")
+        SMTP_PORT = Application.Get("SMTP_PORT")
     End Sub
     Protected Sub writeLogMessage()
+        If serviceFailure Then SendEmail(ToMail, "Web service call failed", logString)
         tw = New IO.StreamWriter(logFileName, True)
 
         ' Wrap another writer around the StreamWriter object.
@@ -68,6 +74,27 @@ Public Class LoggableWebService
         Catch ex As System.Exception
         End Try
     End Sub
+    ''' <summary>
+    ''' Runs one call of a web method whose response has ResponseCode, ResponseLevel and ResponseMessage:
+    ''' logs the request and the response, and when the call fails processes the error and answers "002".
+    ''' </summary>
+    Protected Function LoggedCall(Of T As New)(ByVal serviceName As String, ByVal request As String, ByVal serviceCall As Func(Of T)) As T
+        Dim objResponse As Object
+        BuildLogString(serviceName & " invoked: " & request)
+        Try
+            objResponse = serviceCall()
+        Catch ex As System.Exception
+            ProcessError(serviceName, ex)
+            objResponse = New T
+            objResponse.ResponseCode = "002"
+            objResponse.ResponseLevel = "ERROR"
+            objResponse.ResponseMessage = "INTERNAL ERROR"
+        End Try
+        BuildLogString("ResponseCode:" & objResponse.ResponseCode & " ResponseLevel:" & objResponse.ResponseLevel & " ResponseMessage:" & objResponse.ResponseMessage)
+        writeLogMessage()
+        Return objResponse
+    End Function
+
     Private Sub SendEmail(ByVal sendTo As String, ByVal subjectLine As String, ByVal messageBody As String)
         Try
             If useSMTP AndAlso sendTo.Length > 0 Then

@@ -62,3 +62,19 @@ Public Class MarkNoticeOfRejectionReady
         Return oResponse
     End Function
 End Class
+
+<XmlRoot("MarkNoticeOfRejectionReadyRequestInfo")>
+Public Class MarkNoticeOfRejectionReadyRequestInfo
+    <XmlElement("intTicketID")>
+    Public Property intTicketID() As Integer
+    <XmlElement("intAttendantID")>
+    Public Property intAttendantID() As Integer
+    <XmlElement("intReasonId")>
+    Public Property intReasonId() As Integer
+    <XmlElement("strNotes")>
+    Public Property strNotes() As String
+    <XmlElement("dtEventDateTime")>
+    Public Property dtEventDateTime() As DateTime
+    <XmlElement("intStageID")>
+    Public Property intStageID() As Integer
+End Class

@@ -209,7 +209,7 @@ Public Class OnlineAppeal
                                                 strautoCasePrefix = .nvAutoNumPrefix
                                                 strAutoNumberFormat = .nvAutoNumFormat
 
-                                                strLastCaseNumber = .getLastCaseNumberByCaseTypeId(1)
+                                                strLastCaseNumber = .getLastCaseNumberByCaseTypeId(varCaseTypeID)
 
                                                 strCaseNumber = GenerateNumberFromPattern(strAutoNumberFormat.ToString().ToCharArray(), strLastCaseNumber, strautoCasePrefix)
 

@@ -46,3 +46,17 @@ Public Class VehicleAcceptedAtPound
     End Function
 
 End Class
+
+<System.Xml.Serialization.XmlRoot("VehicleAcceptedAtPoundRequestInfo")> Public Class VehicleAcceptedAtPoundRequestInfo
+    <System.Xml.Serialization.XmlElement("intTicketID")> Public Property intTicketID() As Integer
+    <System.Xml.Serialization.XmlElement("intAttendantId")> Public Property intAttendantId() As Integer
+    <System.Xml.Serialization.XmlElement("intStageID")> Public Property intStageID() As Integer
+    <System.Xml.Serialization.XmlElement("dtEventDateTime")> Public Property dtEventDateTime() As Date
+    <System.Xml.Serialization.XmlElement("strNotes")> Public Property strNotes() As String
+    <System.Xml.Serialization.XmlElement("intReasonID")> Public Property intReasonID() As Integer
+End Class
+
+<System.Xml.Serialization.XmlRoot("VehicleAcceptedAtPoundResponseInfo")> Public Class VehicleAcceptedAtPoundResponseInfo
+    <System.Xml.Serialization.XmlElement("ErrorCode")> Public Property ErrorCode() As String
+    <System.Xml.Serialization.XmlElement("ErrorMessage")> Public Property ErrorMessage() As String
+End Class

@@ -56,6 +56,13 @@ Public Class SearchPVTTicketRequest
     End Property
     Private _language As String
 
+    ''' <summary>
+    ''' A closed PVT is found only when IncludeClosed is set.
+    ''' </summary>
+    Public Property IncludeClosed As Boolean
+
+    Public Property Locale As String
+
 End Class
 
 ''' <summary>

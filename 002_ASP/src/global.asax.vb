@@ -18,6 +18,7 @@ Public Class global_asax
         ReadConfigDetails()
 
         Application("ExternalWSlogFileName") = ExternalWSlogFileName
+        Application("ExternalWSOnlineAppeallogFileName") = ExternalWSlogFileName
         Application("ExternalWSloggingOn") = ExternalWSloggingOn
 
     End Sub

@@ -118,12 +118,12 @@ Public Class BO_Case
         Catch ex As System.Data.SqlClient.SqlException
 
             Dim strError As String
-            Dim strs() As String = ex.Message.Split("|")
+            Dim strs() As String = ex.Errors(0).Message.Split("|")
 
             If (strs(0) = "002") Then
                 strError = "002"
             Else
-                strError = ex.Message
+                strError = ex.Errors(0).Message
             End If
             Select Case strError
                 Case "001"
