@@ -31,7 +31,7 @@ fi
 dotnet build 002_ASP/src/App.vbproj -c Release -v q -nologo
 dotnet build stubs/SqlServer/SqlServer.vbproj -c Release -v q -nologo -o "$RUN/sqlserver"
 
-mkdir -p "$RUN" logs/mail
+mkdir -p "$RUN" logs/mail/cur logs/mail/new logs/mail/tmp
 started() { echo "$1" >> "$RUN/pids"; }
 wait_for() { for _ in $(seq 120); do eval "$1" >/dev/null 2>&1 && return 0; sleep 0.5; done; echo "not ready: $1" >&2; return 1; }
 
