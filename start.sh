@@ -12,9 +12,16 @@ export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 
 stop() {
   [ -f "$RUN/pids" ] || return 0
-  while read -r pid; do kill "$pid" 2>/dev/null || true; done < "$RUN/pids"
+  local pids alive
+  pids=$(cat "$RUN/pids")
   rm -f "$RUN/pids"
-  sleep 1
+  kill $pids 2>/dev/null || true
+  for _ in $(seq 60); do
+    alive=0
+    for pid in $pids; do kill -0 "$pid" 2>/dev/null && alive=1; done
+    [ $alive = 0 ] && return 0
+    sleep 0.5
+  done
 }
 stop
 [ "${1:-}" = stop ] && exit 0

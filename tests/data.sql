@@ -34,4 +34,5 @@ INSERT INTO document (TicketID, OriginalFileName, DocType, Attachment, SourceTyp
 INSERT INTO permit (PermitNumber, RegNumber, CountryID, CategoryID, TypeID, PermitType, StartDate, ExpiryDate, PeriodMonths, Status, OrganisationID) VALUES
  ('PER001', 'PE12RMT', 44, 1, 2, 'Resident', '2026-07-01 00:00:00', '2027-06-30 00:00:00', 12, 'Active', 1),
  ('PER002', 'PE12RMU', 44, 1, 2, 'Resident', '2024-01-01 00:00:00', '2025-01-01 00:00:00', 6, 'Expired', 1),
- ('PER003', 'PE12RMT', 44, 1, 2, 'Visitor', '2026-12-01 00:00:00', '2027-01-01 00:00:00', 1, 'Active', 1);
+ ('PER003', 'PE12RMT', 44, 1, 2, 'Visitor', '2026-12-01 00:00:00', '2027-01-01 00:00:00', 1, 'Active', 1),
+ ('PER004', 'PE12RMV', 44, 1, 2, 'Resident', '2026-04-01 00:00:00', '2027-03-31 00:00:00', 12, 'Active', 1);
