@@ -8,7 +8,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 ROOT=$PWD
 RUN=$ROOT/run
-export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
+export DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 
 stop() {
   [ -f "$RUN/pids" ] || return 0
@@ -58,9 +58,11 @@ started $!
 /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mailbox "$ROOT/logs/mail" > "$RUN/smtp.log" 2>&1 &
 started $!
 
-# The site, started from the repository root so that web.config's relative log paths land in logs/.
+# The site, started in logs/ so that web.config's log file names land there.
+cd "$ROOT/logs"
 fastcgi-mono-server4 /applications=/:"$ROOT/site" /socket=tcp:127.0.0.1:9000 > "$RUN/fastcgi.log" 2>&1 &
 started $!
+cd "$ROOT"
 cat > "$RUN/nginx.conf" <<EOF
 worker_processes 1;
 pid $RUN/nginx.pid;
