@@ -1,16 +1,18 @@
 Public Class OnlineAppealTests
 
+    Private Const Credentials As String = "<AuthHeader xmlns=""http://tempuri.org/""><Username>appeals</Username><Password>appeals-test</Password></AuthHeader>"
+
     Private Shared Function SendTicketDetails(ticketNumber As String, Optional regNumber As String = "") As XElement
         Return CallMethod("OnlineAppeal", "SendTicketDetails", Tempuri,
-                          $"<SearchPVTRequest><regNumber>{regNumber}</regNumber><ticketnumber>{ticketNumber}</ticketnumber></SearchPVTRequest>")
+                          $"<SearchPVTRequest><regNumber>{regNumber}</regNumber><ticketnumber>{ticketNumber}</ticketnumber></SearchPVTRequest>", Credentials)
     End Function
 
     Private Shared Function InitiateAppeal(ticketNumber As String) As XElement
         Return CallMethod("OnlineAppeal", "InitiateAppeal", Tempuri,
             $"<AppealRequest><customerNotes>I was loading</customerNotes><ticketnumber>{ticketNumber}</ticketnumber><contactDetails>" &
-            "<firstName>Ann</firstName><lastName>Lee</lastName><aptNumber>Flat 2</aptNumber><houseNumber>12</houseNumber><streetName>Mill Lane</streetName>" &
+            "<firstName>Ann</firstName><lastName>Lee</lastName><aptNumber>Flat 2</aptNumber><houseNumber>12A</houseNumber><streetName>Mill Lane</streetName>" &
             "<address1>Town</address1><address2>County</address2><postCode>AB1 2CD</postCode><phoneNumber>0123</phoneNumber><email>ann@example.com</email>" &
-            "<mobileNumber>0777</mobileNumber><PersonType>Owner</PersonType></contactDetails></AppealRequest>")
+            "<mobileNumber>0777</mobileNumber><PersonType>2</PersonType></contactDetails></AppealRequest>", Credentials)
     End Function
 
     <Fact>
@@ -35,16 +37,34 @@ Public Class OnlineAppealTests
         Next
     End Sub
 
+    <Theory>
+    <InlineData("SendTicketDetails", "<SearchPVTRequest><ticketnumber>PVT1001</ticketnumber></SearchPVTRequest>", "")>
+    <InlineData("GetPhotograph", "<GetPhotographRequest><ticketnumber>PVT1001</ticketnumber></GetPhotographRequest>", "")>
+    <InlineData("InitiateAppeal", "<AppealRequest><ticketnumber>NOPE</ticketnumber></AppealRequest>", "")>
+    <InlineData("UploadScannedDocuments", "<UploadDocumentRequest><ticketnumber>NOPE</ticketnumber></UploadDocumentRequest>", "")>
+    <InlineData("SendTicketDetails", "<SearchPVTRequest><ticketnumber>PVT1001</ticketnumber></SearchPVTRequest>",
+                "<AuthHeader xmlns=""http://tempuri.org/""><Username>appeals</Username><Password>guess</Password></AuthHeader>")>
+    Public Sub CallsWithoutTheAppealCredentialsAreRefused(method As String, body As String, header As String)
+        Dim response = Post("OnlineAppeal", method, Tempuri, body, header)
+        Dim text = response.Content.ReadAsStringAsync().Result
+        Assert.False(response.IsSuccessStatusCode, text)
+        Assert.Contains("AUTHENTICATION FAILED", text)
+    End Sub
+
     <Fact>
     Public Sub InitiateAppealNumbersEachAppealFromTheAppealPattern()
+        Dim openConnections = Function() Query(Of Long)("SELECT VARIABLE_VALUE FROM information_schema.GLOBAL_STATUS WHERE VARIABLE_NAME = 'THREADS_CONNECTED'")
+        InitiateAppeal("NOPE")
+        Dim connectionsBefore = openConnections()
         Dim first = InitiateAppeal("PVT1002")
         Assert.Equal("000", Field(first, "ResponseCode"))
         Assert.Equal("PVT1002", Field(first, "pvtNumber"))
         Assert.Equal("APL00001", Field(first, "appealNumber"))
         Assert.Equal(4, Query(Of Integer)("SELECT StageID FROM ticket WHERE TicketNumber = @p0", "PVT1002"))
-        Assert.Equal("Flat 2, 12 Mill Lane", Query(Of String)("SELECT c.AddressLine1 FROM contact c JOIN ticket t ON t.ContactID = c.ContactID WHERE t.TicketNumber = @p0", "PVT1002"))
+        Assert.Equal("2 Flat 2, 12A Mill Lane", Query(Of String)("SELECT CONCAT(c.ContactCategoryID, ' ', c.AddressLine1) FROM contact c JOIN ticket t ON t.ContactID = c.ContactID WHERE t.TicketNumber = @p0", "PVT1002"))
         Assert.Equal("APL00002", Field(InitiateAppeal("PVT1003"), "appealNumber"))
         Assert.Equal("223", Field(InitiateAppeal("PVT1002"), "ResponseCode"))
+        Assert.Equal(connectionsBefore, openConnections())
     End Sub
 
     <Fact>
@@ -54,13 +74,14 @@ Public Class OnlineAppealTests
         Dim exhausted = InitiateAppeal("PVT2001")
         Assert.Equal("224", Field(exhausted, "ResponseCode"))
         Assert.Equal("ERROR GENERATING APPEAL NUMBER", Field(exhausted, "ResponseMessage"))
+        Assert.Equal("224", Field(InitiateAppeal("PVT2003"), "ResponseCode"))
     End Sub
 
     <Fact>
     Public Sub UploadScannedDocumentsCountsOnlyDocumentsWithContent()
         Dim document = Function(name As String, content As String) $"<documents><name>{name}</name><type>application/pdf</type><content>{content}</content></documents>"
         Dim upload = Function(ticketNumber As String, documents As String) CallMethod("OnlineAppeal", "UploadScannedDocuments", Tempuri,
-            $"<UploadDocumentRequest><ticketnumber>{ticketNumber}</ticketnumber><customerNotes>evidence</customerNotes><documents>{documents}</documents></UploadDocumentRequest>")
+            $"<UploadDocumentRequest><ticketnumber>{ticketNumber}</ticketnumber><customerNotes>evidence</customerNotes><documents>{documents}</documents></UploadDocumentRequest>", Credentials)
 
         Dim uploaded = upload("PVT1004", document("a.pdf", "QUJD") & document("b.pdf", "") & document("c.pdf", "REVG"))
         Assert.Equal("000", Field(uploaded, "ResponseCode"))
@@ -72,11 +93,11 @@ Public Class OnlineAppealTests
 
     <Fact>
     Public Sub GetPhotographReturnsTheTicketsPhotographs()
-        Dim photographs = CallMethod("OnlineAppeal", "GetPhotograph", Tempuri, "<GetPhotographRequest><ticketnumber>PVT1001</ticketnumber></GetPhotographRequest>")
+        Dim photographs = CallMethod("OnlineAppeal", "GetPhotograph", Tempuri, "<GetPhotographRequest><ticketnumber>PVT1001</ticketnumber></GetPhotographRequest>", Credentials)
         Assert.Equal("000", Field(photographs, "ResponseCode"))
         Assert.Equal({"front.jpg", "rear.jpg"}, Fields(photographs, "name"))
         Assert.Equal({"ZnJvbnQ=", "cmVhcg=="}, Fields(photographs, "content"))
-        Assert.Equal("111", Field(CallMethod("OnlineAppeal", "GetPhotograph", Tempuri, "<GetPhotographRequest><ticketnumber>NOPE</ticketnumber></GetPhotographRequest>"), "ResponseCode"))
+        Assert.Equal("111", Field(CallMethod("OnlineAppeal", "GetPhotograph", Tempuri, "<GetPhotographRequest><ticketnumber>NOPE</ticketnumber></GetPhotographRequest>", Credentials), "ResponseCode"))
     End Sub
 
 End Class

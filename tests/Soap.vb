@@ -21,15 +21,20 @@ Public Module Soap
     End Property
 
     ''' <summary>The response element of service.method, called with body inside the method's element.</summary>
-    Public Function CallMethod(service As String, method As String, ns As String, body As String) As XElement
+    Public Function CallMethod(service As String, method As String, ns As String, body As String, Optional header As String = "") As XElement
+        Dim response = Post(service, method, ns, body, header)
+        Dim text = response.Content.ReadAsStringAsync().Result
+        Assert.True(response.IsSuccessStatusCode, text)
+        Return XDocument.Parse(text).Descendants().First(Function(e) e.Name.LocalName = method & "Response").Elements().First()
+    End Function
+
+    ''' <summary>The HTTP answer to service.method, called with header inside soap:Header.</summary>
+    Public Function Post(service As String, method As String, ns As String, body As String, Optional header As String = "") As HttpResponseMessage
         Dim envelope = $"<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/"">" &
-                       $"<soap:Body><{method} xmlns=""{ns}"">{body}</{method}></soap:Body></soap:Envelope>"
+                       $"<soap:Header>{header}</soap:Header><soap:Body><{method} xmlns=""{ns}"">{body}</{method}></soap:Body></soap:Envelope>"
         Using content As New StringContent(envelope, Encoding.UTF8, "text/xml")
             content.Headers.Add("SOAPAction", $"""{ns}{method}""")
-            Dim response = Client.PostAsync($"http://127.0.0.1:8080/{service}.asmx", content).Result
-            Dim text = response.Content.ReadAsStringAsync().Result
-            Assert.True(response.IsSuccessStatusCode, text)
-            Return XDocument.Parse(text).Descendants().First(Function(e) e.Name.LocalName = method & "Response").Elements().First()
+            Return Client.PostAsync($"http://127.0.0.1:8080/{service}.asmx", content).Result
         End Using
     End Function
 

@@ -3,6 +3,8 @@ USE torriza;
 
 -- Organisation 2's appeal pattern has no numbers left after APL9.
 INSERT INTO casetype VALUES (2, 'appeal', 2, 'APL', 'PPP9');
+-- Organisation 3's appeal pattern ends with a letter, which no number is generated for.
+INSERT INTO casetype VALUES (3, 'appeal', 3, 'APL', 'PPP999A');
 
 INSERT INTO ticket (TicketID, TicketNumber, RegNumber, CountryID, VehicleCategory, VehicleType, Amount, LocationID, IssueDate, OffenceDesc,
   StageID, Status, NextStageDate, FixedChargeNoticeDate, AttendantID, OrganisationID) VALUES
@@ -13,6 +15,7 @@ INSERT INTO ticket (TicketID, TicketNumber, RegNumber, CountryID, VehicleCategor
  (5, 'PVT1005', 'AB12CDJ', 1, 1, 1, 60.00, 2, '2026-11-02 09:35:00', 'Parked in a loading bay', 1, 'Closed', NULL, NULL, 2, 1),
  (6, 'PVT2001', 'ZX99ABC', 1, 1, 1, 70.00, 1, '2026-11-04 10:00:00', 'Parked on a footway', 1, 'Open', NULL, NULL, 1, 2),
  (7, 'PVT2002', 'ZX99ABD', 1, 1, 1, 70.00, 1, '2026-11-04 10:05:00', 'Parked on a footway', 4, 'Open', NULL, NULL, 1, 2),
+ (8, 'PVT2003', 'ZX99ABE', 1, 1, 1, 70.00, 1, '2026-11-04 10:10:00', 'Parked on a footway', 1, 'Open', NULL, NULL, 1, 3),
  (11, 'PVT3001', 'AC01AAA', 1, 1, 1, 60.00, 1, '2026-11-05 08:00:00', 'Parked in a bus lane', 4, 'Open', NULL, NULL, 1, 1),
  (12, 'PVT3002', 'AC01AAB', 1, 1, 1, 60.00, 1, '2026-11-05 08:00:00', 'Parked in a bus lane', 4, 'Open', NULL, NULL, 1, 1),
  (13, 'PVT3003', 'AC01AAC', 1, 1, 1, 60.00, 1, '2026-11-05 08:00:00', 'Parked in a bus lane', 2, 'Open', NULL, NULL, 1, 1),

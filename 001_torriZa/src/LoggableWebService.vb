@@ -51,7 +51,7 @@ Public Class LoggableWebService
         If exception IsNot Nothing Then
             ex = exception.ToString()
         Else
-            ex = ""
+            ex = reason
         End If
 
         errorString = "The call to the " & serviceName & " service has failed: " & ex

@@ -24,9 +24,22 @@ Public Class OnlineAppeal
         Public Password As String
     End Class
 
+    ''' <summary>
+    ''' Refuses the call unless the Authentication header holds the OnlineAppealUsername and
+    ''' OnlineAppealPassword settings.
+    ''' </summary>
+    Private Sub CheckAuthentication()
+        If Authentication Is Nothing OrElse String.IsNullOrEmpty(Authentication.Username) _
+            OrElse Authentication.Username <> System.Configuration.ConfigurationManager.AppSettings("OnlineAppealUsername") _
+            OrElse Authentication.Password <> System.Configuration.ConfigurationManager.AppSettings("OnlineAppealPassword") Then
+            Throw New SoapException("AUTHENTICATION FAILED", SoapException.ClientFaultCode)
+        End If
+    End Sub
+
     <WebMethod()> _
     <System.Web.Services.Protocols.SoapHeaderAttribute("Authentication")> _
     Public Function SendTicketDetails(ByVal objRequest As SearchPVTTicketRequest) As SearchPVTTicketResponse
+        CheckAuthentication()
 
         Dim objResponse As New SearchPVTTicketResponse()
 
@@ -53,6 +66,7 @@ Public Class OnlineAppeal
     <WebMethod()> _
     <System.Web.Services.Protocols.SoapHeaderAttribute("Authentication")> _
     Public Function GetPhotograph(ByVal objRequest As GetPhotographRequest) As GetPhotographResponse
+        CheckAuthentication()
         Dim objResponse As New GetPhotographResponse()
         Dim out As New OnlineAppealResponseStruct
         out.LogStr = DateTime.Now & " : GetPhotograph invoked" & vbCrLf
@@ -89,6 +103,7 @@ Public Class OnlineAppeal
     <WebMethod()> _
     <System.Web.Services.Protocols.SoapHeaderAttribute("Authentication")> _
     Public Function InitiateAppeal(ByVal objRequest As AppealRequest) As AppealResponse
+        CheckAuthentication()
         'Set the appropriate values to the data access object
 
         Dim objResponse As New AppealResponse()
@@ -145,8 +160,8 @@ Public Class OnlineAppeal
                                 .AddContactRequestInfo.intAttendantID = objResponseAppeal.intAttendantId
                                 .AddContactRequestInfo.intTicketID = objResponseAppeal.intTicketID
 
-                                If (Not objRequest.contactDetails.houseNumber = "") Or objRequest.contactDetails.houseNumber.Length >= 1 Then
-                                    .AddContactRequestInfo.intContactCategoryID = Convert.ToInt32(objRequest.contactDetails.houseNumber)
+                                If objRequest.contactDetails.PersonType <> "" Then
+                                    .AddContactRequestInfo.intContactCategoryID = Convert.ToInt32(objRequest.contactDetails.PersonType)
                                 Else
                                     .AddContactRequestInfo.intContactCategoryID = 11
                                 End If
@@ -157,7 +172,7 @@ Public Class OnlineAppeal
                                 .AddContactRequestInfo.nvSurName = objRequest.contactDetails.lastName
 
 
-                                If strCheckAptNumber.Length > 1 Then
+                                If strCheckAptNumber.Length > 0 Then
                                     .AddContactRequestInfo.nvAddressLine1 = objRequest.contactDetails.aptNumber & ", " & objRequest.contactDetails.houseNumber & " " & objRequest.contactDetails.streetName
                                 Else
                                     .AddContactRequestInfo.nvAddressLine1 = objRequest.contactDetails.houseNumber & " " & objRequest.contactDetails.streetName
@@ -267,7 +282,7 @@ Public Class OnlineAppeal
                                     Catch ex As Exception
 
                                         With objResponse
-                                            .ResponseCode = Err.Number
+                                            .ResponseCode = "002"
                                             .ResponseLevel = "ERROR"
                                             .ResponseMessage = ex.Message
                                         End With
@@ -296,7 +311,7 @@ Public Class OnlineAppeal
                 Catch ex As Exception
 
                     With objResponse
-                        .ResponseCode = Err.Number
+                        .ResponseCode = "002"
                         .ResponseLevel = "ERROR"
                         .ResponseMessage = ex.Message
                     End With
@@ -319,6 +334,7 @@ Public Class OnlineAppeal
     <System.Web.Services.Protocols.SoapHeaderAttribute("Authentication")> _
     <WebMethod()> _
     Public Function UploadScannedDocuments(ByVal objRequest As UploadDocumentRequest) As UploadDocumentResponse
+        CheckAuthentication()
         Dim objResponse As New UploadDocumentResponse()
         Dim out As New OnlineAppealResponseStruct
         Dim intDocCount As Integer
@@ -405,11 +421,10 @@ Public Class OnlineAppeal
         Dim objResponse As New Appeal()
 
         Try
-            Dim objBOTicket As New torriZa.BO.BO_Ticket()
             Dim objBOCase As New ConfigurableCaseRequestInfo()
 
             Using objBOOperations As New torriZa.BO.BO_Operations()
-                strXMLField = objBOTicket.getXMLFieldByOperationID(intOperationId)
+                strXMLField = objBOOperations.getXMLFieldByOperationID(intOperationId)
             End Using
 
             Dim objXmlDocument As System.Xml.XmlDocument = New System.Xml.XmlDocument()
@@ -452,7 +467,7 @@ Public Class OnlineAppeal
 
             End While
         Catch ex As Exception
-
+            Throw
         End Try
         getTicketDetails = objResponse
     End Function
@@ -487,6 +502,7 @@ Public Class OnlineAppeal
     Private Shared Function generatePermitNumber(ByVal strPattern As String, ByVal strCurrentNumber As String, ByVal strPrefix As String) As String
         Dim strGeneratedPermitNumber As String = String.Empty
         If strPattern.ToLower.LastIndexOf("a") > strPattern.ToLower.LastIndexOf("9") Then
+            strGeneratedPermitNumber = "ERROR - Due to the template '" & strPattern & "', the number cannot be issued as system can not generate a number that ends with a letter. Please contact your System Administrator, quoting this error."
         Else
             strGeneratedPermitNumber = PermitNumberEndsWithDigit(strPattern, strCurrentNumber, strPrefix)
         End If
@@ -586,18 +602,18 @@ Public Class OnlineAppeal
         logWriter.AppendLine(String.Format("</Root>"))
         Return logWriter.ToString()
     End Function
-    Shared mut As System.Threading.Mutex
+    Dim mut As System.Threading.Mutex
     Private Sub WriteLogString(ByVal logString As String)
-        OnlineAppealWSloggingOn = True
         mut = New System.Threading.Mutex(False, "MyMutexTeldelioOnlineAppeal")
         If OnlineAppealWSloggingOn Then
             mut.WaitOne()
             Try
-                Dim fs As FileStream = New FileStream(OnlineAppealWSlogFileName, FileMode.Append, FileAccess.Write, FileShare.Write)
-                logString += "---------------------------------------------------------------" + vbCrLf
-                AddText(fs, logString)
-                fs.Flush()
-                fs.Close()
+                Using fs As FileStream = New FileStream(OnlineAppealWSlogFileName, FileMode.Append, FileAccess.Write, FileShare.Write)
+                    logString += "---------------------------------------------------------------" + vbCrLf
+                    AddText(fs, logString)
+                    fs.Flush()
+                    fs.Close()
+                End Using
             Catch ex As Exception
                 'Ignore critical exception
             End Try

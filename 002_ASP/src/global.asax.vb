@@ -67,9 +67,9 @@ Public Class global_asax
             ExternalWSloggingOn = oAppReader.GetValue("ExternalWSloggingOn", GetType(Boolean))
 
         Catch ex As global_asax.CustomException
-            ' A failure creating or archiving the log file ends the read here, so the mail and
-            ' debug settings stay unset and logging stays off.
-            Exit Sub
+            ' A failure creating or archiving the log file stops the application's start with its
+            ' message, rather than starting with logging off and the mail settings unset.
+            Throw
         Catch ex As Exception
             'Do nothing
         Finally

@@ -22,6 +22,13 @@ End Class
 Public Class BO_Operations
     Implements IDisposable
 
+    ''' <summary>
+    ''' The operation's paramBlock: &lt;paramBlock&gt;&lt;param name="..." value="..."/&gt;...&lt;/paramBlock&gt;.
+    ''' </summary>
+    Public Function getXMLFieldByOperationID(ByVal intOperationId As Integer) As String
+        Return SqlHelper.ExecuteScalar(strConnStr, CommandType.StoredProcedure, "[dbo].[GTKT_SP_Operations]", {NewParameter("@nvOperation", "getXMLFieldByOperationID"), NewParameter("@intOperationID", intOperationId)})
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         GC.SuppressFinalize(Me)
     End Sub

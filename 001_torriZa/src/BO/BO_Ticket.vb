@@ -126,13 +126,6 @@ Public Class BO_Ticket
         End Try
     End Sub
 
-    ''' <summary>
-    ''' The operation's paramBlock: &lt;paramBlock&gt;&lt;param name="..." value="..."/&gt;...&lt;/paramBlock&gt;.
-    ''' </summary>
-    Public Function getXMLFieldByOperationID(ByVal intOperationId As Integer) As String
-        Return SqlHelper.ExecuteScalar(strConnStr, CommandType.StoredProcedure, "[dbo].[GTKT_SP_Operations]", {NewParameter("@nvOperation", "getXMLFieldByOperationID"), NewParameter("@intOperationID", intOperationId)})
-    End Function
-
     Public Sub MarkNoticeOfAcceptanceReady()
         MarkNoticeOfAcceptanceReadyResponseInfo = ConfigurableAction(MarkNoticeOfAcceptanceReadyOperation, MarkNoticeOfAcceptanceReadyRequestInfo)
     End Sub

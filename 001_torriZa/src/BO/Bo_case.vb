@@ -12,9 +12,9 @@ Public Class BO_Case
 
     Private Shared _AppealAddLock As New Object
 
-    Private Shared _nvAutoNumFormat As String
-    Private Shared _nvAutoNumPrefix As String
-    Private Shared _intCaseTypeID As Integer
+    Private _nvAutoNumFormat As String
+    Private _nvAutoNumPrefix As String
+    Private _intCaseTypeID As Integer
 
     Property ConfigurableCaseResponseInfo() As ConfigurableCaseResponseInfo
         Get
@@ -238,19 +238,18 @@ Public Class BO_Case
         oParam(1).Value = nvCaseTypeName
         oParam(2) = New SqlParameter("@intOrganizationID", SqlDbType.Int)
         oParam(2).Value = intOrganizationID
-        Dim dr As SqlDataReader = Nothing
-        dr = SqlHelper.ExecuteReader(strConnStr, CommandType.StoredProcedure, "[dbo].[GTKT_SP_CaseType]", oParam)
-
         Dim blnReturn As Boolean = False
 
-        If dr.Read() Then
-            intCaseTypeID = dr.Item("int_CaseTypeID").ToString()
-            nvAutoNumPrefix = dr.Item("nv_NumPrefix").ToString()
-            nvAutoNumFormat = dr.Item("nv_NumFormat").ToString()
-            blnReturn = True
-        Else
-            blnReturn = False
-        End If
+        Using dr As SqlDataReader = SqlHelper.ExecuteReader(strConnStr, CommandType.StoredProcedure, "[dbo].[GTKT_SP_CaseType]", oParam)
+            If dr.Read() Then
+                intCaseTypeID = dr.Item("int_CaseTypeID").ToString()
+                nvAutoNumPrefix = dr.Item("nv_NumPrefix").ToString()
+                nvAutoNumFormat = dr.Item("nv_NumFormat").ToString()
+                blnReturn = True
+            Else
+                blnReturn = False
+            End If
+        End Using
         oParam = Nothing
 
         getCaseTypeIDByName = blnReturn
