@@ -35,7 +35,7 @@ if [ ${#need[@]} -gt 0 ]; then
   DEBIAN_FRONTEND=noninteractive apt-get install -y -q "${need[@]}"
 fi
 
-dotnet build 002_ASP/src/App.vbproj -c Release -v q -nologo
+dotnet build ASP/App.vbproj -c Release -v q -nologo
 dotnet build stubs/SqlServer/SqlServer.vbproj -c Release -v q -nologo -o "$RUN/sqlserver"
 
 mkdir -p "$RUN" logs/mail/cur logs/mail/new logs/mail/tmp
