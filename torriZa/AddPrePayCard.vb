@@ -12,7 +12,7 @@ Public Class AddPrePayCard
     <WebMethod(Description:="Receives RequestInfo class object who contains all values need to add new Pre Pay Card,In return it will send ResponseInfo class object which will tell whether an operation is successfull ,if not it will return errorCode and errorMessage.")> _
     Public Function addPrePayCard(ByVal objRequest As addPrePayRequestInfo) As addPrePayResponseInfo
         Dim objResponse As New addPrePayResponseInfo
-        Dim objCard As New torriZa.BO.Bo_PrePayCard
+        Dim objCard As New torriZa.BO.BO_PrePayCard
         With objCard
             .addPrePayRequestInfo = objRequest
             Try

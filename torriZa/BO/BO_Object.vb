@@ -35,7 +35,7 @@ Public Class BO_Operations
 
 End Class
 
-Public Class Bo_PrePayCard
+Public Class BO_PrePayCard
 
     Public Property addPrePayRequestInfo As addPrePayRequestInfo
     Public Property addPrePayResponseInfo As New addPrePayResponseInfo
