@@ -11,66 +11,66 @@ Public Class PayUnPayTest
 
     <WebMethod()> _
     Public Function PayCPMSTicketTest(ByVal ticketNumber As String, ByVal amount As Decimal, ByVal paymentDate As DateTime, ByVal receiptNumber As String, ByVal paymentIdentifier As String) As PayCPMSTicketResponse
-        Dim test As New CPMStoPRIRORIOWebService
-        Dim test1 As New PayCPMSTicketRequest
+        Dim service As New CPMStoPRIRORIOWebService
+        Dim request As New PayCPMSTicketRequest
 
-        test1.TicketNumber = ticketNumber
-        test1.PaidAmount = Convert.ToDouble(amount)
-        test1.PaymentDate = paymentDate
-        test1.ReceiptNumber = receiptNumber
-        test1.PaymentIdentifier = paymentIdentifier
-        Return test.PayCPMSTicket(test1)
+        request.TicketNumber = ticketNumber
+        request.PaidAmount = Convert.ToDouble(amount)
+        request.PaymentDate = paymentDate
+        request.ReceiptNumber = receiptNumber
+        request.PaymentIdentifier = paymentIdentifier
+        Return service.PayCPMSTicket(request)
     End Function
 
     <WebMethod()> _
     Public Function UnPayCPMSTicketTest(ByVal ticketNumber As String, ByVal amount As Decimal, ByVal paymentDate As DateTime, ByVal receiptNumber As String, ByVal paymentIdentifier As String) As UnPayCPMSTicketResponse
-        Dim test As New CPMStoPRIRORIOWebService
-        Dim test1 As New UnPayCPMSTicketRequest
+        Dim service As New CPMStoPRIRORIOWebService
+        Dim request As New UnPayCPMSTicketRequest
 
-        test1.TicketNumber = ticketNumber
-        test1.PaidAmount = Convert.ToDouble(amount)
-        test1.PaymentDate = paymentDate
-        test1.ReceiptNumber = receiptNumber
-        test1.PaymentIdentifier = paymentIdentifier
-        Return test.UnPayCPMSTicket(test1)
+        request.TicketNumber = ticketNumber
+        request.PaidAmount = Convert.ToDouble(amount)
+        request.PaymentDate = paymentDate
+        request.ReceiptNumber = receiptNumber
+        request.PaymentIdentifier = paymentIdentifier
+        Return service.UnPayCPMSTicket(request)
     End Function
 
     <WebMethod()> _
     Public Function GetPVTStatusTest(ByVal ticketNumber As String) As GetPVTStatusResponse
-        Dim test As New CPMStoPRIRORIOWebService
-        Dim test1 As New GetPVTStatusRequest
+        Dim service As New CPMStoPRIRORIOWebService
+        Dim request As New GetPVTStatusRequest
 
-        test1.TicketNumber = ticketNumber
-        Return test.GetPVTStatus(test1)
+        request.TicketNumber = ticketNumber
+        Return service.GetPVTStatus(request)
     End Function
 
 
     <WebMethod()> _
     Public Function PayCPMSTicketTest2(ByVal ticketNumber As String, ByVal amount As Decimal, ByVal paymentDate As DateTime, ByVal receiptNumber As String, ByVal paymentIdentifier As String, ByVal kioskID As String, ByVal kioskPayDateTime As String) As PayCPMSTicketResponse
-        Dim test As New CPMStoPRIRORIOWebService2
-        Dim test1 As New PayCPMSTicketRequest
+        Dim service As New CPMStoPRIRORIOWebService2
+        Dim request As New PayCPMSTicketRequest
 
-        test1.TicketNumber = ticketNumber
-        test1.PaidAmount = Convert.ToDouble(amount)
-        test1.PaymentDate = paymentDate
-        test1.ReceiptNumber = receiptNumber
-        test1.PaymentIdentifier = paymentIdentifier
-        test1.KioskID = kioskID
-        test1.KioskPayDateTime = kioskPayDateTime
-        Return test.PayCPMSTicket2(test1)
+        request.TicketNumber = ticketNumber
+        request.PaidAmount = Convert.ToDouble(amount)
+        request.PaymentDate = paymentDate
+        request.ReceiptNumber = receiptNumber
+        request.PaymentIdentifier = paymentIdentifier
+        request.KioskID = kioskID
+        request.KioskPayDateTime = kioskPayDateTime
+        Return service.PayCPMSTicket2(request)
     End Function
 
     <WebMethod()> _
     Public Function UnPayCPMSTicketTest2(ByVal ticketNumber As String, ByVal amount As Decimal, ByVal paymentDate As DateTime, ByVal receiptNumber As String, ByVal paymentIdentifier As String) As UnPayCPMSTicketResponse
-        Dim test As New CPMStoPRIRORIOWebService2
-        Dim test1 As New UnPayCPMSTicketRequest
+        Dim service As New CPMStoPRIRORIOWebService2
+        Dim request As New UnPayCPMSTicketRequest
 
-        test1.TicketNumber = ticketNumber
-        test1.PaidAmount = Convert.ToDouble(amount)
-        test1.PaymentDate = paymentDate
-        test1.ReceiptNumber = receiptNumber
-        test1.PaymentIdentifier = paymentIdentifier
-        Return test.UnPayCPMSTicket2(test1)
+        request.TicketNumber = ticketNumber
+        request.PaidAmount = Convert.ToDouble(amount)
+        request.PaymentDate = paymentDate
+        request.ReceiptNumber = receiptNumber
+        request.PaymentIdentifier = paymentIdentifier
+        Return service.UnPayCPMSTicket2(request)
     End Function
 
 End Class
