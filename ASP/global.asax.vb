@@ -81,7 +81,7 @@ Public Class global_asax
     Private Sub LogMaintenance()
         Dim FileInfo As IO.FileInfo
         Dim lngSize As Long
-        Dim KBSize As Long = 1048576 'bytes to MB rate
+        Dim BytesPerMB As Long = 1048576
         Dim MBSize As Double
         Dim FilePath As String
         Dim sArchiveName As String
@@ -96,7 +96,7 @@ Public Class global_asax
 
                 ' Divides by 1048576 bytes per MB, so a file of 8,388,608 bytes gives 8.0 and is
                 ' archived.
-                MBSize = lngSize / KBSize
+                MBSize = lngSize / BytesPerMB
                 'Check if size is >= 8MB
                 If MBSize >= 8 Then
                     'archive the log file

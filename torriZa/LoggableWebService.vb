@@ -64,12 +64,12 @@ Public Class LoggableWebService
         BuildLogString(message, writeTimestamp)
     End Sub
 
-    Private Sub BuildLogString(ByVal STR As String, ByVal withTimeStamp As Boolean) Implements IErrorHandler.BuildLogString
+    Private Sub BuildLogString(ByVal message As String, ByVal withTimeStamp As Boolean) Implements IErrorHandler.BuildLogString
         Try
             If withTimeStamp Then
-                logString = logString + " : " + System.DateTime.Now.ToShortDateString & " " & System.DateTime.Now.ToShortTimeString & "   " & STR + vbCrLf
+                logString = logString + " : " + System.DateTime.Now.ToShortDateString & " " & System.DateTime.Now.ToShortTimeString & "   " & message + vbCrLf
             Else
-                logString = logString + " : " + STR + vbCrLf
+                logString = logString + " : " + message + vbCrLf
             End If
         Catch ex As System.Exception
         End Try

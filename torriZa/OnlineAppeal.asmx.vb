@@ -489,8 +489,8 @@ Public Class OnlineAppeal
         End If
         For intIndex As Short = 0 To strPattern.Length - 1
             Dim ch As Char = strPattern(intIndex)
-            Dim strPatternMemeber As String = ch.ToString().ToLower
-            Select Case strPatternMemeber
+            Dim strPatternMember As String = ch.ToString().ToLower
+            Select Case strPatternMember
                 Case "9"
                     If Not Char.IsNumber(strCurrentNumber(intIndex)) Then
                         Return False
@@ -512,16 +512,16 @@ Public Class OnlineAppeal
         Dim strGeneratedPermitNumber As String = String.Empty
         Try
             Dim blnUseSpecifiedCurrentNumber As Boolean = False
-            Dim intPattenStartIndex As Integer = 0
+            Dim intPatternStartIndex As Integer = 0
             Dim strPrependNumber As String
             If String.IsNullOrEmpty(strCurrentNumber) Then
                 blnUseSpecifiedCurrentNumber = True
                 strCurrentNumber = strPattern.Replace("9", "0")
                 Dim strActualPrefix As String = String.Empty
 
-                While CStr(strCurrentNumber(intPattenStartIndex)) = "P"
-                    strActualPrefix = strActualPrefix & strPrefix(intPattenStartIndex)
-                    intPattenStartIndex += 1
+                While CStr(strCurrentNumber(intPatternStartIndex)) = "P"
+                    strActualPrefix = strActualPrefix & strPrefix(intPatternStartIndex)
+                    intPatternStartIndex += 1
                 End While
                 strCurrentNumber = strActualPrefix & strCurrentNumber.Substring(strActualPrefix.Length)
             End If

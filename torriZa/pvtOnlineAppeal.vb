@@ -77,13 +77,13 @@ Public Class SearchPVTTicketResponse
     ''' </summary>
     Public Property ResponseCode As String
         Get
-            Return _intResponseCode
+            Return _strResponseCode
         End Get
         Set(value As String)
-            _intResponseCode = value
+            _strResponseCode = value
         End Set
     End Property
-    Private _intResponseCode As String
+    Private _strResponseCode As String
 
     Public Property ResponseLevel As String
         Get
@@ -407,13 +407,13 @@ End Class
 Public Class AppealResponse
     Public Property ResponseCode() As String
         Get
-            Return _intResponseCode
+            Return _strResponseCode
         End Get
         Set(value As String)
-            _intResponseCode = value
+            _strResponseCode = value
         End Set
     End Property
-    Private _intResponseCode As String
+    Private _strResponseCode As String
 
     Public Property ResponseLevel() As String
         Get
@@ -489,13 +489,13 @@ Public Class Appeal
 
     Public Property ResponseCode() As String
         Get
-            Return _intResponseCode
+            Return _strResponseCode
         End Get
         Set(value As String)
-            _intResponseCode = value
+            _strResponseCode = value
         End Set
     End Property
-    Private _intResponseCode As String
+    Private _strResponseCode As String
 
     Public Property ResponseLevel() As String
         Get
@@ -756,13 +756,13 @@ End Class
 Public Class UploadDocumentResponse
     Public Property ResponseCode() As String
         Get
-            Return _intResponseCode
+            Return _strResponseCode
         End Get
         Set(value As String)
-            _intResponseCode = value
+            _strResponseCode = value
         End Set
     End Property
-    Private _intResponseCode As String
+    Private _strResponseCode As String
 
     Public Property ResponseLevel() As String
         Get

@@ -170,11 +170,11 @@ Public Class BO_Case
 
         End SyncLock
     End Sub
-    Public Function validateEventDetails(ByVal ticketnumber As Integer) As Appeal
+    Public Function validateEventDetails(ByVal intTicketID As Integer) As Appeal
 
         Dim oParam(1) As SqlParameter
         oParam(0) = New SqlParameter("@intObjectId", SqlDbType.Int)
-        oParam(0).Value = ticketnumber
+        oParam(0).Value = intTicketID
         oParam(1) = New SqlParameter("@nvOperation", SqlDbType.NVarChar, 50)
         oParam(1).Value = "validateTicketForAppeal"
         Dim objAppeal As New Appeal
