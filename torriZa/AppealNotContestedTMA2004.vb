@@ -55,7 +55,7 @@ End Class
 <System.Xml.Serialization.XmlRoot("AppealNotContestedTMA2004RequestInfo")> Public Class AppealNotContestedTMA2004RequestInfo
     Private _intAttendantID As Integer
     Private _intTicketID As Integer
-    Private _intStageID As String
+    Private _intStageID As Integer
     Private _dtEventDateTime As Date
     Private _strNotes As String
     Private _intReasonID As Integer
@@ -80,10 +80,10 @@ End Class
 
     <System.Xml.Serialization.XmlElement("intStageID")> Public Property intStageID() As Integer
         Get
-            Return CInt(Me._intStageID)
+            Return Me._intStageID
         End Get
         Set(ByVal value As Integer)
-            Me._intStageID = CStr(value)
+            Me._intStageID = value
         End Set
     End Property
 

@@ -23,7 +23,7 @@ Public Class LoggableWebService
     Private SMTP_PORT As Integer
     Private CouncilName As String
     Public Sub New()
-        logFileName = CType(Application.Get("logFileName"), String)
+        logFileName = Application.Get("logFileName")
         ToMail = Application.Get("ToMail")
         FromMail = Application.Get("FromMail")
         FromPwd = Application.Get("FromPwd")

@@ -226,7 +226,7 @@ Public Class OnlineAppeal
 
                                                 strLastCaseNumber = .getLastCaseNumberByCaseTypeId(varCaseTypeID)
 
-                                                strCaseNumber = GenerateNumberFromPattern(strAutoNumberFormat.ToString().ToCharArray(), strLastCaseNumber, strautoCasePrefix)
+                                                strCaseNumber = GenerateNumberFromPattern(strAutoNumberFormat.ToCharArray(), strLastCaseNumber, strautoCasePrefix)
 
                                                 If strCaseNumber.StartsWith("ERROR") Then
                                                     objResponse.ResponseCode = "224"
@@ -519,7 +519,7 @@ Public Class OnlineAppeal
                 strCurrentNumber = strPattern.Replace("9", "0")
                 Dim strActualPrefix As String = String.Empty
 
-                While CStr(strCurrentNumber(intPatternStartIndex)) = "P"
+                While strCurrentNumber(intPatternStartIndex) = "P"c
                     strActualPrefix = strActualPrefix & strPrefix(intPatternStartIndex)
                     intPatternStartIndex += 1
                 End While
@@ -532,12 +532,12 @@ Public Class OnlineAppeal
             Dim intStartIndexOfPlaceHolder As Integer = 0
             Dim blnStringPatternMatched As Boolean = False
             For intIndex As Integer = 0 To (strPattern.Length) - 1
-                If CStr(strPattern(intIndex)) = "9" Then
+                If strPattern(intIndex) = "9"c Then
                     intStartIndexOfPlaceHolder = intIndex
                     intNoOfPlaceHolder = 0
                     Dim intPatternIndex As Integer
                     For intPatternIndex = intIndex + 1 To (strPattern.Length) - 1
-                        If CStr(strPattern(intPatternIndex)) = "9" Then
+                        If strPattern(intPatternIndex) = "9"c Then
                             intNoOfPlaceHolder += 1
                             Continue For
                         End If
@@ -555,7 +555,7 @@ Public Class OnlineAppeal
                     strReturnValue = strReturnValue & strCurrentNumber(intIndex)
                     Continue For
                 End If
-                If CStr(strPattern(intIndex)) = "P" Then
+                If strPattern(intIndex) = "P"c Then
                     strReturnValue = strReturnValue & strPrefix(intIndex)
                     Continue For
                 End If
@@ -565,14 +565,14 @@ Public Class OnlineAppeal
             If blnStringPatternMatched Then
                 strPrependNumber = (Integer.Parse(strCurrentNumber.Substring(intStartIndexOfPlaceHolder)) + 1).ToString()
                 Dim intNewNumberLength As Integer = strPrependNumber.PadLeft(intNoOfPlaceHolder + 1, "0"c).Length
-                Dim intCurrentNumberLength As Integer = Convert.ToString(strPattern).Substring(intStartIndexOfPlaceHolder).Length
+                Dim intCurrentNumberLength As Integer = strPattern.Substring(intStartIndexOfPlaceHolder).Length
                 If intNewNumberLength > intCurrentNumberLength Then
-                    strGeneratedPermitNumber = "ERROR - Due to the template '" & Convert.ToString(strPattern) & "’, the number cannot be issued as no available numbers remain. Unfortunately no further action is possible until the template is updated or other appropriate action taken. Please contact your System Administrator, quoting this error."
+                    strGeneratedPermitNumber = "ERROR - Due to the template '" & strPattern & "’, the number cannot be issued as no available numbers remain. Unfortunately no further action is possible until the template is updated or other appropriate action taken. Please contact your System Administrator, quoting this error."
                     Return strGeneratedPermitNumber
                 End If
-                strGeneratedPermitNumber = strReturnValue.ToString() & strPrependNumber.PadLeft(intNoOfPlaceHolder + 1, "0"c)
+                strGeneratedPermitNumber = strReturnValue & strPrependNumber.PadLeft(intNoOfPlaceHolder + 1, "0"c)
             Else
-                strGeneratedPermitNumber = "ERROR - Due to the template '" & Convert.ToString(strPattern) & "’, the number cannot be issued as system can not generate the next permit number. Unfortunately no further action is possible until the template is updated or other appropriate action taken. Please contact your System Administrator, quoting this error."
+                strGeneratedPermitNumber = "ERROR - Due to the template '" & strPattern & "’, the number cannot be issued as system can not generate the next permit number. Unfortunately no further action is possible until the template is updated or other appropriate action taken. Please contact your System Administrator, quoting this error."
             End If
         Catch ex As Exception
             If TypeOf ex Is FormatException Then

@@ -242,7 +242,7 @@ Public Class BO_Case
 
         Using dr As SqlDataReader = SqlHelper.ExecuteReader(strConnStr, CommandType.StoredProcedure, "[dbo].[GTKT_SP_CaseType]", oParam)
             If dr.Read() Then
-                intCaseTypeID = dr.Item("int_CaseTypeID").ToString()
+                intCaseTypeID = dr.Item("int_CaseTypeID")
                 nvAutoNumPrefix = dr.Item("nv_NumPrefix").ToString()
                 nvAutoNumFormat = dr.Item("nv_NumFormat").ToString()
                 blnReturn = True
