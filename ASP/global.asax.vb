@@ -46,9 +46,7 @@ Public Class global_asax
 
                     ' Wrapping in CustomException lets the outer handler tell log-file failures
                     ' apart from settings read failures.
-                    Dim ex2 As New CustomException("Error Creating or Maintaining External Web Service log file. Check that path to log file exists. Exception: " & ex.ToString)
-
-                    Throw ex2
+                    Throw New CustomException("Error Creating or Maintaining External Web Service log file. Check that path to log file exists. Exception: " & ex.ToString)
 
                 End Try
 

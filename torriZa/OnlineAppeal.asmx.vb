@@ -75,9 +75,7 @@ Public Class OnlineAppeal
             With objBOTicket
                 Try
 
-                    Dim objResponseAppeal As New Appeal()
-
-                    objResponseAppeal = .getTicketDetailsForAppeal(objRequest.ticketnumber)
+                    Dim objResponseAppeal As Appeal = .getTicketDetailsForAppeal(objRequest.ticketnumber)
 
                     If objResponseAppeal.ResponseCode = "000" Then
                         objResponse = .getPhotographsforAppeal(objRequest)
@@ -118,20 +116,14 @@ Public Class OnlineAppeal
 
                     'Added a validation that the appeal should only allow if there is any appeal event associated with the stage and any other events are not associated with the stage.
 
-                    Dim ContactReq As New AddContactRequestInfo()
-                    Dim ConfigurableCaseReq As New ConfigurableCaseRequestInfo()
-                    Dim ConfigurableCaseResp As New configurableActionResponseInfo()
-
-                    Dim objResponseAppeal As New Appeal()
-                    objResponseAppeal = .getTicketDetailsForAppeal(objRequest.ticketnumber)
+                    Dim objResponseAppeal As Appeal = .getTicketDetailsForAppeal(objRequest.ticketnumber)
 
                     If objResponseAppeal.ResponseCode = "000" Then
 
                         Dim strResponseCode As String
                         Using objCase As New torriZa.BO.BO_Case()
                             With objCase
-                                Dim objValidateAppeal As New Appeal()
-                                objValidateAppeal = .validateEventDetails(objResponseAppeal.intTicketID)
+                                Dim objValidateAppeal As Appeal = .validateEventDetails(objResponseAppeal.intTicketID)
                                 strResponseCode = objValidateAppeal.ResponseCode
                             End With
                         End Using
@@ -210,7 +202,6 @@ Public Class OnlineAppeal
                                     Try
                                         Using objCase As New torriZa.BO.BO_Case()
                                             With objCase
-                                                ConfigurableCaseReq.intTicketID = objResponseAppeal.intTicketID
 
 
                                                 Dim strLastCaseNumber As String = String.Empty
@@ -218,13 +209,11 @@ Public Class OnlineAppeal
                                                 If Not .getCaseTypeIDByName("appeal", objResponseAppeal.intOrganisationId) Then
                                                     Throw New Exception("NoCaseTypeFound")
                                                 End If
-                                                Dim varCaseTypeID As Integer
-                                                varCaseTypeID = .intCaseTypeID
-                                                intcaseTypeID = varCaseTypeID.ToString
+                                                intcaseTypeID = .intCaseTypeID
                                                 strautoCasePrefix = .nvAutoNumPrefix
                                                 strAutoNumberFormat = .nvAutoNumFormat
 
-                                                strLastCaseNumber = .getLastCaseNumberByCaseTypeId(varCaseTypeID)
+                                                strLastCaseNumber = .getLastCaseNumberByCaseTypeId(intcaseTypeID)
 
                                                 strCaseNumber = GenerateNumberFromPattern(strAutoNumberFormat.ToCharArray(), strLastCaseNumber, strautoCasePrefix)
 
@@ -341,16 +330,14 @@ Public Class OnlineAppeal
         Using objBOTicket As New torriZa.BO.BO_Ticket()
             With objBOTicket
                 Try
-                    Dim objResponseAppeal As New Appeal()
-                    objResponseAppeal = .getTicketDetailsForAppeal(objRequest.ticketnumber)
+                    Dim objResponseAppeal As Appeal = .getTicketDetailsForAppeal(objRequest.ticketnumber)
 
                     Dim objBOObj As New torriZa.BO.BO_Object()
                     out.LogStr = DateTime.Now & " : UploadScannedDocuments invoked" & vbCrLf
                     out.LogStr += "TicketNumber:" & objResponseAppeal.intTicketID & "; CustomerNote:" & objRequest.customerNotes & "; AttendantId:" & objResponseAppeal.intAttendantId & "; StageID:" & objResponseAppeal.intStageID & vbCrLf
                     With objBOObj
                         If objResponseAppeal.ResponseCode = "000" Then
-                            Dim documentList As New List(Of documents)()
-                            documentList = objRequest.documents
+                            Dim documentList As List(Of documents) = objRequest.documents
 
                             If documentList.Count > 0 Then
 
@@ -421,7 +408,6 @@ Public Class OnlineAppeal
         Dim objResponse As New Appeal()
 
         Try
-            Dim objBOCase As New ConfigurableCaseRequestInfo()
 
             Using objBOOperations As New torriZa.BO.BO_Operations()
                 strXMLField = objBOOperations.getXMLFieldByOperationID(intOperationId)
@@ -431,8 +417,7 @@ Public Class OnlineAppeal
             objXmlDocument.XmlResolver = Nothing
             objXmlDocument.LoadXml(strXMLField)
             Dim objxmlNavigator As System.Xml.XPath.XPathNavigator = objXmlDocument.CreateNavigator()
-            Dim objnodeItor As System.Xml.XPath.XPathNodeIterator = Nothing
-            objnodeItor = objxmlNavigator.Select("/paramBlock/param")
+            Dim objnodeItor As System.Xml.XPath.XPathNodeIterator = objxmlNavigator.Select("/paramBlock/param")
             While objnodeItor.MoveNext()
                 Dim node As System.Xml.XPath.XPathNavigator = objnodeItor.Current.Clone()
 
